@@ -125,7 +125,7 @@ Namespace Guestbook.Types
 
         ''' <summary>
         ''' A new barcode id: the milliseconds since year 1, raised by one where the last id was
-        ''' given in the same millisecond, so each call gives another id. Fifteen digits.
+        ''' given in the same millisecond, so each call gives another id. Fourteen digits.
         ''' </summary>
         Public Shared Function CreateBarCodeID() As String
             SyncLock BarCodeLock

@@ -973,7 +973,7 @@ Public Class Main
                         For Each tmpLabelSetup As LabelSetting In lstAccessLabelSetup
                             sqlSqlCommand.Parameters.Add("@Path", SqlDbType.VarChar, 500).Value = IIf(tmpLabelSetup.ImagePath = Nothing, DBNull.Value, tmpLabelSetup.ImagePath)
                             sqlSqlCommand.Parameters.Add("@Align", SqlDbType.TinyInt).Value = IIf(tmpLabelSetup.ImageAlignment = Nothing, DBNull.Value, tmpLabelSetup.ImageAlignment)
-                            sqlSqlCommand.Parameters.Add("@Type", SqlDbType.TinyInt).Value = IIf(tmpLabelSetup.Type = Nothing, DBNull.Value, tmpLabelSetup.Type)
+                            sqlSqlCommand.Parameters.Add("@Type", SqlDbType.TinyInt).Value = tmpLabelSetup.Type
                             sqlSqlCommand.CommandText = "Update LabelSetup Set ImagePath=@Path, ImageAlign=@Align Where Type = @Type"
                             If sqlSqlCommand.ExecuteNonQuery() <= 0 Then
                                 sqlSqlCommand.CommandText = "Insert Into LabelSetup Values(@Type,@Path,@Align)"

@@ -1,10 +1,12 @@
 Imports GuestbookConverter
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs the wizard as a user does, on a UI thread of its own (the default forms are per thread),
 ''' and answers its dialogs from a WinForms timer that finds them among the open forms.
 ''' </summary>
-Friend Class WizardRun
+Public Class WizardRun
     Public ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "gbconv-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly OldDb As String = IO.Path.Combine(Folder, "old.mdb")
     Public ReadOnly NewDb As String = IO.Path.Combine(Folder, "new.db")
@@ -17,8 +19,8 @@ Friend Class WizardRun
     Public Port As Integer
 
     Public Shared ReadOnly ProgramFolder As String = AppDomain.CurrentDomain.BaseDirectory
-    ''' <summary>Where Main writes Settings.ini: beside the program, as My.Application sees it.</summary>
-    Public Shared ReadOnly SettingsIni As String = IO.Path.Combine(Program.Application.Info.DirectoryPath, "Settings.ini")
+    ''' <summary>Where Main writes Settings.ini: beside the program (not shadow-copied, see xunit.runner.json).</summary>
+    Public Shared ReadOnly SettingsIni As String = IO.Path.Combine(ProgramFolder, "Settings.ini")
 
     ''' <summary>Makes the old database from olddb.sql with sqlite3, then runs oldDbSql on it.</summary>
     Public Sub New(Optional ByVal oldDbSql As String = "")
@@ -132,7 +134,10 @@ Friend Class WizardRun
                 While reader.Read()
                     Dim row(reader.FieldCount - 1) As String
                     For i As Integer = 0 To reader.FieldCount - 1
-                        row(i) = If(reader.IsDBNull(i), Nothing, System.Convert.ToString(reader.GetValue(i), Globalization.CultureInfo.InvariantCulture))
+                        Dim value As Object = reader.GetValue(i)
+                        If TypeOf value Is Boolean Then value = If(value, 1, 0)
+                        If TypeOf value Is Date Then value = CDate(value).ToString("yyyy-MM-dd HH:mm:ss.fff")
+                        row(i) = If(reader.IsDBNull(i), Nothing, System.Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))
                     Next
                     rows.Add(row)
                 End While
