@@ -50,9 +50,10 @@ Public Class WizardTests
                                  Dim boxes = {page.chkVisits, page.chkSettings, page.chkFields, page.chkSearch}
                                  Dim flags As Func(Of Boolean()) = Function() New Boolean() {wizard.Converter.VisitInfo, wizard.Converter.Settings, wizard.Converter.Fields, wizard.Converter.Searches}
                                  For i As Integer = 0 To 3
+                                     Dim ticked As Integer = i
                                      boxes(i).Checked = True
                                      Assert.True(wizard.btnNext.Enabled)
-                                     Assert.Equal(Enumerable.Range(0, 4).Select(Function(j) j = i), flags())
+                                     Assert.Equal(Enumerable.Range(0, 4).Select(Function(j) j = ticked), flags())
                                      boxes(i).Checked = False
                                      Assert.False(wizard.btnNext.Enabled)
                                  Next
