@@ -144,17 +144,7 @@ Class SqlBridge
 
     ' Runs SQL that returns nothing; gives the error text, or Nothing when it worked.
     Function Exec(sql As String) As String
-        Dim r As New SqlResult
-        Try
-            Using cmd = cn.CreateCommand()
-                cmd.CommandText = sql
-                cmd.ExecuteNonQuery()
-            End Using
-            Return Nothing
-        Catch ex As Exception
-            SetError(r, ex)
-            Return r.ErrorText
-        End Try
+        Return Run(sql, Nothing).ErrorText
     End Function
 
     Function BeginTran() As String
