@@ -117,9 +117,11 @@ Public Class Main
         Catch ex As OleDb.OleDbException
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Application.Exit()
+            Exit Sub
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Application.Exit()
+            Exit Sub
         Finally
             ' Each read below reopens this same connection and closes it in its own Finally, so
             ' every block must open it itself.
@@ -151,9 +153,11 @@ Public Class Main
         Catch ex As OleDb.OleDbException
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Application.Exit()
+            Exit Sub
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Application.Exit()
+            Exit Sub
         Finally
             sqlAccessConnection.Close()
             LanguageCommand.Dispose()
@@ -190,7 +194,7 @@ Public Class Main
 
 
         ' Any error in reading or writing that is not caught inside ends the method at the
-        ' outermost catch, which does nothing.
+        ' outermost catch, which shows it and ends the program.
         Try
             Dim frmProgress As New Progress
             frmProgress.StartPosition = FormStartPosition.CenterScreen
@@ -261,9 +265,11 @@ Public Class Main
                 Catch ex As OleDb.OleDbException
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Finally
                     sqlAccessConnection.Close()
                     sqlAccessFieldsCommand.Dispose()
@@ -310,9 +316,11 @@ Public Class Main
                 Catch ex As OleDb.OleDbException
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Finally
                     sqlAccessConnection.Close()
                     sqlAccessSettingsCommand.Dispose()
@@ -613,9 +621,11 @@ Public Class Main
                 Catch ex As OleDb.OleDbException
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Finally
                     sqlAccessConnection.Close()
                     sqlAccessSearchesCommand.Dispose()
@@ -643,13 +653,13 @@ Public Class Main
                             tmpEntry.VisitArrangement = rdrVisitsReader("Arrangement")
                             tmpEntry.CompanyId = IIf(rdrVisitsReader("Identity") Is DBNull.Value, "", rdrVisitsReader("Identity"))
                             tmpEntry.RegDate = rdrVisitsReader("Registered")
-                            ' A date equal to the DateTime default stays unset and goes to SQL
-                            ' Server as NULL.
-                            tmpEntry.InDate = IIf(CDate(rdrVisitsReader("InDate")) = Nothing, Nothing, CDate(rdrVisitsReader("InDate")))
+                            ' A null date, or one equal to the DateTime default, stays unset and
+                            ' goes to SQL Server as NULL.
+                            tmpEntry.InDate = If(rdrVisitsReader("InDate") Is DBNull.Value OrElse CDate(rdrVisitsReader("InDate")) = Nothing, Nothing, CDate(rdrVisitsReader("InDate")))
                             ' DateDiff with DateInterval.Year counts calendar-year boundaries, so
                             ' an out-date more than ten calendar years before now is dropped and
                             ' later stored as NULL.
-                            tmpEntry.OutDate = IIf(CDate(rdrVisitsReader("OutDate")) = Nothing Or DateDiff(DateInterval.Year, CDate(rdrVisitsReader("OutDate")), Now) > 10, Nothing, CDate(rdrVisitsReader("OutDate")))
+                            tmpEntry.OutDate = If(rdrVisitsReader("OutDate") Is DBNull.Value OrElse CDate(rdrVisitsReader("OutDate")) = Nothing OrElse DateDiff(DateInterval.Year, CDate(rdrVisitsReader("OutDate")), Now) > 10, Nothing, CDate(rdrVisitsReader("OutDate")))
                             tmpEntry.VisitStatus = CInt(rdrVisitsReader("VisitStatus"))
 
                             ' The Fields column holds the sixteen values separated by "$". If
@@ -688,9 +698,11 @@ Public Class Main
                 Catch ex As OleDb.OleDbException
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     Application.Exit()
+                    Exit Sub
                 Finally
                     sqlAccessConnection.Close()
                     sqlAccessVisitsCommand.Dispose()
@@ -705,6 +717,7 @@ Public Class Main
                 Application.Exit()
                 My.Application.ApplicationContext.ExitThread()
                 Me.Close()
+                Exit Sub
             End If
 
 
@@ -822,21 +835,21 @@ Public Class Main
                         ' no matching row changes nothing. Parameters are rebuilt on each pass and
                         ' cleared after the statement runs.
                         For Each tmpField As Field In lstAccessFields
-                            ' Empty or unset strings are sent as NULL.
+                            ' Empty or unset strings are sent as NULL; flags and numbers as they are.
                             sqlSqlCommand.Parameters.Add("@Name", SqlDbType.VarChar, 50).Value = IIf(tmpField.Name = Nothing, DBNull.Value, tmpField.Name)
-                            sqlSqlCommand.Parameters.Add("@FieldType", SqlDbType.TinyInt).Value = IIf(tmpField.FieldType = Nothing, DBNull.Value, tmpField.FieldType)
-                            sqlSqlCommand.Parameters.Add("@InUse", SqlDbType.Bit).Value = IIf(tmpField.IsInUse = Nothing, DBNull.Value, tmpField.IsInUse)
-                            sqlSqlCommand.Parameters.Add("@Obligatory", SqlDbType.Bit).Value = IIf(tmpField.IsObligatory = Nothing, DBNull.Value, tmpField.IsObligatory)
-                            sqlSqlCommand.Parameters.Add("@Administration", SqlDbType.Bit).Value = IIf(tmpField.IsAdministration = Nothing, DBNull.Value, tmpField.IsAdministration)
-                            sqlSqlCommand.Parameters.Add("@Searchfield", SqlDbType.Bit).Value = IIf(tmpField.IsSearchField = Nothing, DBNull.Value, tmpField.IsSearchField)
-                            sqlSqlCommand.Parameters.Add("@Employee", SqlDbType.Bit).Value = IIf(tmpField.IsEmployee = Nothing, DBNull.Value, tmpField.IsEmployee)
-                            sqlSqlCommand.Parameters.Add("@DisplayOrder", SqlDbType.Int).Value = IIf(tmpField.DisplayOrder = Nothing, DBNull.Value, tmpField.DisplayOrder)
-                            sqlSqlCommand.Parameters.Add("@ListMode", SqlDbType.TinyInt).Value = IIf(tmpField.ListMode = Nothing, DBNull.Value, tmpField.ListMode)
+                            sqlSqlCommand.Parameters.Add("@FieldType", SqlDbType.TinyInt).Value = tmpField.FieldType
+                            sqlSqlCommand.Parameters.Add("@InUse", SqlDbType.Bit).Value = tmpField.IsInUse
+                            sqlSqlCommand.Parameters.Add("@Obligatory", SqlDbType.Bit).Value = tmpField.IsObligatory
+                            sqlSqlCommand.Parameters.Add("@Administration", SqlDbType.Bit).Value = tmpField.IsAdministration
+                            sqlSqlCommand.Parameters.Add("@Searchfield", SqlDbType.Bit).Value = tmpField.IsSearchField
+                            sqlSqlCommand.Parameters.Add("@Employee", SqlDbType.Bit).Value = tmpField.IsEmployee
+                            sqlSqlCommand.Parameters.Add("@DisplayOrder", SqlDbType.Int).Value = tmpField.DisplayOrder
+                            sqlSqlCommand.Parameters.Add("@ListMode", SqlDbType.TinyInt).Value = tmpField.ListMode
                             sqlSqlCommand.Parameters.Add("@ListText", SqlDbType.Text).Value = IIf(tmpField.ListText = Nothing, DBNull.Value, tmpField.ListText)
                             sqlSqlCommand.Parameters.Add("@ListFile", SqlDbType.VarChar, 512).Value = IIf(tmpField.ListFile = Nothing, DBNull.Value, tmpField.ListFile)
                             sqlSqlCommand.Parameters.Add("@ListFields", SqlDbType.VarChar, 50).Value = IIf(tmpField.ListFileFields = Nothing, DBNull.Value, tmpField.ListFileFields)
                             sqlSqlCommand.Parameters.Add("@ListSep", SqlDbType.VarChar, 1).Value = IIf(tmpField.ListFileFieldSep = Nothing, DBNull.Value, tmpField.ListFileFieldSep)
-                            sqlSqlCommand.Parameters.Add("@ListStart", SqlDbType.SmallInt).Value = IIf(tmpField.ListFileFieldStart = Nothing, DBNull.Value, tmpField.ListFileFieldStart)
+                            sqlSqlCommand.Parameters.Add("@ListStart", SqlDbType.SmallInt).Value = tmpField.ListFileFieldStart
                             sqlSqlCommand.Parameters.Add("@StoreIndex", SqlDbType.Int).Value = tmpField.StoreIndex
                             sqlSqlCommand.CommandText = "Update fields Set Name = @Name,FieldType = @FieldType,InUse = @InUse,Obligatory = @Obligatory,Administration = @Administration,SearchField = @SearchField," & _
                             "Employee = @Employee,DisplayOrder = @DisplayOrder,ListMode = @ListMode,ListText = @ListText,ListFile = @ListFile,ListFileFields = @ListFields,ListFileFieldSep = @ListSep,ListFileFieldStart = @ListStart Where StoreIndex = @StoreIndex"
@@ -972,7 +985,7 @@ Public Class Main
                     If lstAccessLabelSetup.Count > 0 Then
                         For Each tmpLabelSetup As LabelSetting In lstAccessLabelSetup
                             sqlSqlCommand.Parameters.Add("@Path", SqlDbType.VarChar, 500).Value = IIf(tmpLabelSetup.ImagePath = Nothing, DBNull.Value, tmpLabelSetup.ImagePath)
-                            sqlSqlCommand.Parameters.Add("@Align", SqlDbType.TinyInt).Value = IIf(tmpLabelSetup.ImageAlignment = Nothing, DBNull.Value, tmpLabelSetup.ImageAlignment)
+                            sqlSqlCommand.Parameters.Add("@Align", SqlDbType.TinyInt).Value = tmpLabelSetup.ImageAlignment
                             sqlSqlCommand.Parameters.Add("@Type", SqlDbType.TinyInt).Value = tmpLabelSetup.Type
                             sqlSqlCommand.CommandText = "Update LabelSetup Set ImagePath=@Path, ImageAlign=@Align Where Type = @Type"
                             If sqlSqlCommand.ExecuteNonQuery() <= 0 Then
@@ -989,7 +1002,7 @@ Public Class Main
 
                     If lstAccessLabelLines.Count > 0 Then
                         For Each tmpLabelLines As LabelLines In lstAccessLabelLines
-                            sqlSqlCommand.Parameters.Add("@Value", SqlDbType.Int).Value = IIf(tmpLabelLines.Value = Nothing, DBNull.Value, tmpLabelLines.Value)
+                            sqlSqlCommand.Parameters.Add("@Value", SqlDbType.Int).Value = tmpLabelLines.Value
                             sqlSqlCommand.Parameters.Add("@Text", SqlDbType.VarChar, 100).Value = IIf(tmpLabelLines.Text = Nothing, DBNull.Value, tmpLabelLines.Text)
                             sqlSqlCommand.Parameters.Add("@Pre", SqlDbType.Bit).Value = IIf(tmpLabelLines.Prefix = Nothing, False, tmpLabelLines.Prefix)
                             sqlSqlCommand.Parameters.Add("@FontName", SqlDbType.VarChar, 50).Value = IIf(tmpLabelLines.Font.Name = Nothing, "Arial", tmpLabelLines.Font.Name)
@@ -1016,7 +1029,7 @@ Public Class Main
 
                     If lstAccessSettings.Count > 0 Then
                         For Each tmpSettings As Settings In lstAccessSettings
-                            sqlSqlCommand.Parameters.Add("@Recognize", SqlDbType.Bit).Value = IIf(tmpSettings.Recognition = False, True, tmpSettings.Recognition)
+                            sqlSqlCommand.Parameters.Add("@Recognize", SqlDbType.Bit).Value = IIf(tmpSettings.Recognition = False, False, tmpSettings.Recognition)
                             sqlSqlCommand.Parameters.Add("@Checkout", SqlDbType.Bit).Value = IIf(tmpSettings.AutoCheckOut = Nothing, False, tmpSettings.AutoCheckOut)
                             sqlSqlCommand.Parameters.Add("@CheckOutVal", SqlDbType.Int).Value = IIf(tmpSettings.AutoCheckoutValue = Nothing, 12, tmpSettings.AutoCheckoutValue)
                             sqlSqlCommand.Parameters.Add("@Delete", SqlDbType.Bit).Value = IIf(tmpSettings.AutoDelete = Nothing, False, tmpSettings.AutoDelete)
@@ -1026,7 +1039,7 @@ Public Class Main
                             sqlSqlCommand.Parameters.Add("@PrintIfField", SqlDbType.Bit).Value = IIf(tmpSettings.PrintIfField = Nothing, False, tmpSettings.PrintIfField)
                             sqlSqlCommand.Parameters.Add("@PrintParkingField", SqlDbType.VarChar, 50).Value = IIf(tmpSettings.PrintParkingField = Nothing, DBNull.Value, tmpSettings.PrintParkingField)
                             sqlSqlCommand.Parameters.Add("@EvakFilePath", SqlDbType.Text).Value = IIf(tmpSettings.EvakFilePath = Nothing, DBNull.Value, tmpSettings.EvakFilePath)
-                            sqlSqlCommand.Parameters.Add("@TouchScreen", SqlDbType.Bit).Value = IIf(tmpSettings.TouchScreen = Nothing, True, tmpSettings.TouchScreen)
+                            sqlSqlCommand.Parameters.Add("@TouchScreen", SqlDbType.Bit).Value = IIf(tmpSettings.TouchScreen = Nothing, False, tmpSettings.TouchScreen)
                             sqlSqlCommand.Parameters.Add("@SelfServiceImage", SqlDbType.Bit).Value = IIf(tmpSettings.SelfServiceImage = Nothing, False, tmpSettings.SelfServiceImage)
                             sqlSqlCommand.Parameters.Add("@SelfServiceImagePath", SqlDbType.Text).Value = IIf(tmpSettings.SelfServiceImagePath = Nothing, DBNull.Value, tmpSettings.SelfServiceImagePath)
                             sqlSqlCommand.Parameters.Add("@SelfServiceImageSize", SqlDbType.TinyInt).Value = IIf(tmpSettings.SelfServiceImageSize = Nothing, 0, tmpSettings.SelfServiceImageSize)
@@ -1148,7 +1161,7 @@ Public Class Main
 
                 ' The INI file is written after the transaction whatever its outcome, and only
                 ' when settings were converted. A missing key throws and skips the remaining
-                ' writes; the catch discards the error.
+                ' writes; the catch shows the error.
                 Try
                     If lstAccessSettings.Count > 0 Then
                         ' File.Create returns an open stream; disposing it at once releases the
@@ -1198,7 +1211,7 @@ Public Class Main
 
                     End If
                 Catch ex As Exception
-
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                 End Try
                 ' The pauses keep the final progress state visible before the form closes and the
                 ' application exits.
@@ -1213,7 +1226,8 @@ Public Class Main
             End Try
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Application.Exit()
         End Try
 
     End Sub

@@ -9,6 +9,14 @@ Public Class frmAccessData
     End Sub
 
     ''' <summary>
+    ''' A path typed or pasted into the box is the chosen file as much as one picked in the dialog.
+    ''' </summary>
+    Private Sub txtAccessPath_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAccessPath.TextChanged
+        Main.Converter.AccessPath = txtAccessPath.Text
+        ValidateNext()
+    End Sub
+
+    ''' <summary>
     ''' The Next button belongs to Main and is shared by every page, so its state is reset each time
     ''' this page becomes active.
     ''' </summary>

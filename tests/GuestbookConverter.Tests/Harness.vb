@@ -12,6 +12,8 @@ Public Class WizardRun
     Public ReadOnly NewDb As String = IO.Path.Combine(Folder, "new.db")
     ''' <summary>Logins tried at frmLogin in turn, as {user, password}; Nothing presses Cancel.</summary>
     Public Logins As New Queue(Of String())
+    ''' <summary>Run just before Cancel is pressed at frmLogin.</summary>
+    Public BeforeCancel As Action
     Public LanguageAnswer As String = "nb-NO"
     Public Messages As New List(Of String)
     ''' <summary>What each dialog saw when it opened: its title, and the Progress window's status and bar.</summary>
@@ -99,6 +101,7 @@ Public Class WizardRun
             Dim login As frmLogin = f
             Dim attempt As String() = Logins.Dequeue()
             If attempt Is Nothing Then
+                If BeforeCancel IsNot Nothing Then BeforeCancel()
                 login.btnCancel.PerformClick()
             Else
                 login.txtServer.Text = "localhost," & Port

@@ -40,6 +40,11 @@ Public Class WizardTests
                                  wizard.Show()
                                  wizard.btnNext.PerformClick()
                                  Assert.False(wizard.btnNext.Enabled)
+                                 Program.Forms.frmAccessData.txtAccessPath.Text = "typed.mdb"
+                                 Assert.True(wizard.btnNext.Enabled)
+                                 Assert.Equal("typed.mdb", wizard.Converter.AccessPath)
+                                 Program.Forms.frmAccessData.txtAccessPath.Text = ""
+                                 Assert.False(wizard.btnNext.Enabled)
                                  Program.Forms.frmAccessData.btnOpenFile.PerformClick()
                                  Assert.Equal(run.OldDb, Program.Forms.frmAccessData.txtAccessPath.Text)
                                  Assert.Equal(run.OldDb, wizard.Converter.AccessPath)

@@ -20,7 +20,7 @@ INSERT INTO Settings VALUES
  ('GuestBookPwd','test'), ('PrintThisAsCarLabel','Bilnummer'),
  ('AutoDeleteEnable','Sann'), ('AutoCheckOutEnable','Usann'),
  ('UsePrintThisAsCarLabel','Usann'), ('UserPrintLabel','Sann'), ('UserPrintCarLabel','Usann'),
- ('UsePressureScreen','Sann'), ('UserAutoGetVisitor','Usann'), ('UseGuestBookPwd','Usann'),
+ ('UsePressureScreen','Usann'), ('UserAutoGetVisitor','Usann'), ('UseGuestBookPwd','Usann'),
  ('StartupUsingSecondaryLanguage','Usann'),
  -- ID;Name;x;x;x;LogoSelfService;x;x;LogoLabel;x;LogoParking;x;EmployeePath
  ('Identity_1','1;Firma Nord AS;;;;logo1.bmp;;;label1.bmp;;parking1.bmp;;ansatte1.txt'),
@@ -68,4 +68,7 @@ INSERT INTO Visits VALUES
  ('V2',NULL,'Kurs','Firma Sør AS','2024-05-10 12:00:00','2024-05-10 12:05:00','2024-05-10 15:45:00',2,
   'Test Person$Firma B$$$$$$$$$$$$$$$'),
  ('V3','G1','Møte','Firma Nord AS','2024-11-20 07:30:00','2024-11-20 07:30:00','2024-11-20 16:00:00',1,
-  'Ola Testmann$Firma A$Kari');
+  'Ola Testmann$Firma A$Kari'),
+ -- still checked in (no out date), and expected but not yet in (no in date either)
+ ('V4','G1','Møte','Firma Sør AS','2024-12-01 08:00:00','2024-12-01 08:05:00',NULL,1,'Per Inne$Firma B'),
+ ('V5','G1','Møte','Firma Nord AS','2024-12-01 08:00:00',NULL,NULL,0,'Kommer Snart$Firma A');
