@@ -16,8 +16,7 @@ Public Class frmLogin
         Main.Converter.ConnectionString = builder.ConnectionString
         Guestbook.DataAccess.ConnectionManager.ConnectionString = builder.ConnectionString
         Try
-            Using connection As New SqlClient.SqlConnection(builder.ConnectionString)
-                connection.Open()
+            Using connection As SqlClient.SqlConnection = Guestbook.DataAccess.ConnectionManager.GetConnection()
             End Using
             DialogResult = Windows.Forms.DialogResult.OK
         Catch ex As Exception
