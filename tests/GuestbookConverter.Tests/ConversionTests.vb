@@ -1,5 +1,5 @@
 ''' <summary>
-''' One conversion of the test data with every box ticked, read by the tests of jobs 7 to 11 and 13.
+''' One conversion of the test data with every box ticked, read by the tests of what it converts.
 ''' </summary>
 Public Class FullConversion
     Public ReadOnly Run As New WizardRun()
@@ -83,7 +83,7 @@ Public Class ConversionTests
 End Class
 
 ''' <summary>
-''' Jobs 6, 12 and 14: conversions that stop, each on data of its own.
+''' Conversions that stop (another version, Cancel at login, unreadable data, a failed write), each on data of its own.
 ''' </summary>
 Public Class StoppedConversionTests
 

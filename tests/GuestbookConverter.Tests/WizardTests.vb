@@ -1,7 +1,7 @@
 Imports GuestbookConverter
 
 ''' <summary>
-''' Jobs 1, 2, 4 and 5: the wizard's pages, through the default instance of Main.
+''' The wizard's pages, through the default instance of Main.
 ''' </summary>
 Public Class WizardTests
 
