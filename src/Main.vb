@@ -486,7 +486,7 @@ Public Class Main
                     tmpSettings.TouchScreen = IIf(dicSettings.Item("UsePressureScreen") = "Sann", True, False)
                     tmpSettings.Recognition = IIf(dicSettings.Item("UserAutoGetVisitor") = "Sann", True, False)
                     tmpSettings.SelfServicePassword = IIf(dicSettings.Item("UseGuestBookPwd") = "Sann", True, False)
-                    tmpSettings.SelfServiceStartupLng = IIf(IIf(dicSettings.Item("StartupUsingSecondaryLanguage") = "Sann", True, False), "en", "no")
+                    tmpSettings.SelfServiceStartupLng = IIf(dicSettings.Item("StartupUsingSecondaryLanguage") = "Sann", "en", "no")
                 End Try
 
 
@@ -561,7 +561,7 @@ Public Class Main
                         ' throws, and the catch retries with "Sann" as the only true value.
                         tmpLabelLines.Font = New Font("Arial", CInt(dicSettings.Item("Label(0)_Line(" & X & ")").Split(";")(2)), CType(IIf(dicSettings.Item("Label(0)_Line(" & X & ")").Split(";")(3), FontStyle.Bold, FontStyle.Regular), FontStyle))
                     Catch ex As Exception
-                        tmpLabelLines.Font = New Font("Arial", CInt(dicSettings.Item("Label(0)_Line(" & X & ")").Split(";")(2)), CType(IIf(IIf(dicSettings.Item("Label(0)_Line(" & X & ")").Split(";")(3) = "Sann", True, False), FontStyle.Bold, FontStyle.Regular), FontStyle))
+                        tmpLabelLines.Font = New Font("Arial", CInt(dicSettings.Item("Label(0)_Line(" & X & ")").Split(";")(2)), CType(IIf(dicSettings.Item("Label(0)_Line(" & X & ")").Split(";")(3) = "Sann", FontStyle.Bold, FontStyle.Regular), FontStyle))
                     End Try
                     lstAccessLabelLines.Add(tmpLabelLines)
                 Next
@@ -586,9 +586,9 @@ Public Class Main
 
                     End Try
                     Try
-                        tmpLabelLines2.Font = New Font("Arial", CInt(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(2)), CType(IIf(IIf(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(3), True, False), FontStyle.Bold, FontStyle.Regular), FontStyle))
+                        tmpLabelLines2.Font = New Font("Arial", CInt(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(2)), CType(IIf(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(3), FontStyle.Bold, FontStyle.Regular), FontStyle))
                     Catch ex As Exception
-                        tmpLabelLines2.Font = New Font("Arial", CInt(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(2)), CType(IIf(IIf(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(3) = "Sann", True, False), FontStyle.Bold, FontStyle.Regular), FontStyle))
+                        tmpLabelLines2.Font = New Font("Arial", CInt(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(2)), CType(IIf(dicSettings.Item("Label(1)_Line(" & X & ")").Split(";")(3) = "Sann", FontStyle.Bold, FontStyle.Regular), FontStyle))
                     End Try
                     lstAccessLabelLines.Add(tmpLabelLines2)
                 Next
