@@ -165,31 +165,31 @@ Public Class Main
 
         Dim frmNewL As frmLanguage
 
-        Dim dtLanguage1 As Globalization.CultureInfo
-        Dim dtlanguage2 As Globalization.CultureInfo
+        Dim DefaultCulture As Globalization.CultureInfo
+        Dim AlternativeCulture As Globalization.CultureInfo
 
         Try
             ' GetCultureInfo throws for a name it does not know. The user then picks the culture
             ' in frmLanguage, and that choice is used for the field texts and languages.
-            dtLanguage1 = Globalization.CultureInfo.GetCultureInfo(DefaultLanguage, DefaultLanguage)
+            DefaultCulture = Globalization.CultureInfo.GetCultureInfo(DefaultLanguage, DefaultLanguage)
         Catch ex As Exception
             frmNewL = New frmLanguage
             frmNewL.Text = "Velg språk for standard språk. (" & DefaultLanguage & ")"
             frmNewL.HideButton(sender, New System.EventArgs)
             frmNewL.StartPosition = FormStartPosition.CenterScreen
             frmNewL.ShowDialog()
-            dtLanguage1 = frmNewL.Culture
+            DefaultCulture = frmNewL.Culture
         End Try
 
         Try
-            dtlanguage2 = Globalization.CultureInfo.GetCultureInfo(AlternativeLanguage, AlternativeLanguage)
+            AlternativeCulture = Globalization.CultureInfo.GetCultureInfo(AlternativeLanguage, AlternativeLanguage)
         Catch ex As Exception
             frmNewL = New frmLanguage
             frmNewL.Text = "Velg språk for alternativt språk. (" & AlternativeLanguage & ")"
             frmNewL.HideButton(sender, New System.EventArgs)
             frmNewL.StartPosition = FormStartPosition.CenterScreen
             frmNewL.ShowDialog()
-            dtlanguage2 = frmNewL.Culture
+            AlternativeCulture = frmNewL.Culture
         End Try
 
 
@@ -237,13 +237,13 @@ Public Class Main
                             ' field's StoreIndex. The second language's texts come from the Lng2
                             ' columns.
                             Dim tmpFieldText As New FieldText
-                            tmpFieldText.Culture = dtLanguage1.Name
+                            tmpFieldText.Culture = DefaultCulture.Name
                             tmpFieldText.StoreIndex = tmpField.StoreIndex
                             tmpFieldText.Text = rdrFieldsReader("Caption")
                             tmpFieldText.HelpText = rdrFieldsReader("HelpText")
                             tmpFieldText.DefaultText = rdrFieldsReader("Default")
                             Dim tmpFieldText2 As New FieldText
-                            tmpFieldText2.Culture = dtlanguage2.Name
+                            tmpFieldText2.Culture = AlternativeCulture.Name
                             tmpFieldText2.StoreIndex = tmpField.StoreIndex
                             tmpFieldText2.Text = rdrFieldsReader("Lng2Caption")
                             tmpFieldText2.HelpText = rdrFieldsReader("Lng2HelpText")
@@ -285,10 +285,10 @@ Public Class Main
                     tmpField.DisplayOrder = lstAccessFields.Count + 1
                     Dim tmpText As New FieldText
                     tmpText.StoreIndex = lstAccessFields.Count + 1
-                    tmpText.Culture = dtLanguage1.Name
+                    tmpText.Culture = DefaultCulture.Name
                     Dim tmpText2 As New FieldText
                     tmpText2.StoreIndex = lstAccessFields.Count + 1
-                    tmpText2.Culture = dtlanguage2.Name
+                    tmpText2.Culture = AlternativeCulture.Name
                     lstAccessFields.Add(tmpField)
                     lstAccessFieldText.Add(tmpText)
                     lstAccessFieldText.Add(tmpText2)
@@ -334,12 +334,12 @@ Public Class Main
                 Dim ln As New Language
                 ' The culture Name is the key matched against Culture.CultureId, a VarChar(6),
                 ' when saving.
-                ln.ID = dtLanguage1.Name
-                ln.Name = dtLanguage1.NativeName
+                ln.ID = DefaultCulture.Name
+                ln.Name = DefaultCulture.NativeName
                 ln.IsUserdefined = True
                 ln.IsInUse = True
                 ln.DisplayOrder = 3
-                ln.Language = dtLanguage1
+                ln.Language = DefaultCulture
                 ln.ModifiedDate = Now
                 ln.WelcomeText = dicSettings.Item("Text_1")
                 ln.WelcomeHelpText = dicSettings.Item("Text_2").Replace(";", Environment.NewLine)
@@ -357,12 +357,12 @@ Public Class Main
                 frmProgress.UpdateProgress(intProgress)
 
                 Dim ln2 As New Language
-                ln2.ID = dtlanguage2.Name
-                ln2.Name = dtlanguage2.NativeName
+                ln2.ID = AlternativeCulture.Name
+                ln2.Name = AlternativeCulture.NativeName
                 ln2.IsUserdefined = True
                 ln2.IsInUse = True
                 ln2.DisplayOrder = 4
-                ln2.Language = dtlanguage2
+                ln2.Language = AlternativeCulture
                 ln2.ModifiedDate = Now
                 ln2.WelcomeText = dicSettings.Item("Text_5")
                 ln2.WelcomeHelpText = dicSettings.Item("Text_6").Replace(";", Environment.NewLine)
