@@ -721,7 +721,7 @@ Public Class Main
             End If
 
 
-            Dim sqlSqlConnection As New SqlConnection
+            Dim sqlSqlConnection As SqlConnection
             Try
 
                 sqlSqlConnection = Guestbook.DataAccess.ConnectionManager.GetConnection
