@@ -774,7 +774,7 @@ Public Class Main
                         sqlSqlCommand.Parameters.Add("@ObjectCategoryName", SqlDbType.VarChar, 50, "ADCategoryName")
                         sqlSqlCommand.Parameters.Add("@TimeOut", SqlDbType.Bit, 2, "ADTimeOut")
                         sqlSqlCommand.Parameters.Add("@TimeOutSec", SqlDbType.Int, 8, "ADTimeOutSec")
-                        sqlSqlCommand.Parameters.Add("@Installation", SqlDbType.VarChar, 8, "MAGInstalltionNo")
+                        sqlSqlCommand.Parameters.Add("@Installation", SqlDbType.VarChar, 8, "MAGInstallationNo")
                         sqlSqlCommand.Parameters.Add("@Card", SqlDbType.VarChar, 8, "MAGCardNo")
                         sqlSqlCommand.Parameters.Add("@Version", SqlDbType.VarChar, 4, "MAGVersionNo")
                         sqlSqlCommand.Parameters.Add("@Sep", SqlDbType.Char, 1, "MAGSeparator")
